@@ -16,8 +16,8 @@ namespace CommonData {
         }
         public enum logMode {
             Open = 0,      //･ｪﾊｼﾖｴﾐﾐ
-            Lic = 5,       //ﾖﾈﾐ砉ﾜﾀ・
-            Close = 9      //ﾀ｣ｻｻﾖｴﾐﾐ
+            logForLicenceCheck = 5,       //ﾖﾈﾐ砉ﾜﾀ・
+            logForEndThisApp = 9      //ﾀ｣ｻｻﾖｴﾐﾐ
             //ｲｻﾒｪﾊｹﾓﾃ1ｻ箚ｻﾊｹﾓﾃﾖｴﾐﾐﾋ・
         }
         public enum ReturnCode {

@@ -3,6 +3,8 @@ Imports System.Security.Cryptography
 Imports System.IO
 Imports OpenCvSharp
 Imports OpenCvSharp.Extensions
+Imports Point = System.Drawing.Point
+Imports Size = System.Drawing.Size
 Imports System.Runtime.InteropServices
 Imports System.Text
 
@@ -361,8 +363,11 @@ Public Class ScanForm
 
             If _bmp IsNot Nothing AndAlso _graphic IsNot Nothing Then
                 ' This runs on the UI thread and draws straight onto the picture box, bypassing
-                ' Paint, so the preview is not kept across repaints.
-                _graphic.DrawImage(_bmp, xH, yH, xx, yy)
+                ' Paint, so the preview is not kept across repaints. Mono's libgdiplus draws
+                ' nothing for a 24bpp bitmap on outside memory such as _bmp, so a copy is drawn.
+                Using frameImage = BitmapConverter.ToBitmap(_frame)
+                    _graphic.DrawImage(frameImage, xH, yH, xx, yy)
+                End Using
             End If
 
         Catch ex As Exception

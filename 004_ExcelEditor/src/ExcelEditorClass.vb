@@ -210,7 +210,7 @@ Public Class ExcelEditorClass
 		_DocWorkbookRes = GetXMLDocument("xl\_rels\workbook.xml.rels")
 
 		_DocSharedStrings = GetXMLDocument("xl\sharedStrings.xml")
-		For Each str In _DocSharedStrings.GetElementsByTagName("si")
+		For Each str As Object In _DocSharedStrings.GetElementsByTagName("si")
 			Dim element = CType(str, Xml.XmlElement)
 			If element.ChildNodes(0).FirstChild Is Nothing Then
 				' 空文字

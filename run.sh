@@ -1,0 +1,27 @@
+#!/usr/bin/env bash
+# Starts a program under Mono after `dotnet build`:
+#   ./run.sh menu                               the menu program (スキャナ保存ヘルパー)
+#   ./run.sh scan CAMERA RESOLUTION FOLDER      the scan program, as the menu starts it
+#   ./run.sh initlog                            the event-log set-up tool
+# It lays the built programs out in run/, where the menu's relative names Tools\DocumentScanForm.exe
+# and Tools\<InitLog>.exe resolve under Mono, keeps the event log in run/eventlog, and puts the
+# camera stand-in (stubs/camera) in front of /dev/video0 with the picture STUB_CAMERA_JPEG names
+# (default: stubs/camera/sample.jpg; set it empty for "no camera").
+set -e
+root=$(cd "$(dirname "$0")" && pwd)
+run=$root/run
+initlog=スキャナ保存ヘルパーイベントログ初期設定.exe
+mkdir -p "$run/eventlog"
+cp -r "$root/005_Resources/src/bin/Debug/net48/." "$root/002_DocumentScanForm/src/bin/Debug/net48/." "$run/"
+cp "$run/DocumentScanForm.exe" "$run/Tools\\DocumentScanForm.exe"
+cp "$run/DocumentScanForm.exe.config" "$run/Tools\\DocumentScanForm.exe.config"
+cp "$root/003_InitLog/src/bin/Debug/net48/$initlog" "$run/Tools\\$initlog"
+export MONO_IOMAP=all MONO_EVENTLOG_TYPE="local:$run/eventlog" LD_PRELOAD="$run/libgcicamera.so"
+export STUB_CAMERA_JPEG="${STUB_CAMERA_JPEG-$root/stubs/camera/sample.jpg}"
+cd "$run"
+case "$1" in
+  menu) exec mono App.exe ;;
+  scan) shift; exec mono DocumentScanForm.exe "$@" ;;
+  initlog) exec mono "Tools\\$initlog" ;;
+  *) echo "usage: $0 menu | scan CAMERA RESOLUTION FOLDER | initlog" >&2; exit 2 ;;
+esac
