@@ -176,9 +176,9 @@ Public Class MenuForm
             _ps.WaitForExit()
             Activate()
             Dim _wk = _ps.StandardOutput.ReadToEnd()
-            ' Line feeds are dropped and the rest is split into lines; line one is the camera name
-            ' and line two is the resolution.
-            Dim _SettingValue = _wk.Replace(vbLf, String.Empty).Split(ControlChars.CrLf)
+            ' Carriage returns are dropped and the rest is split at line feeds, so both CR LF and
+            ' Mono's LF line ends work; line one is the camera name and line two is the resolution.
+            Dim _SettingValue = _wk.Replace(vbCr, String.Empty).Split(ControlChars.Lf)
             My.Settings.UseCameraName = _SettingValue(0)
             My.Settings.UseResolution = _SettingValue(1)
             My.Settings.Save()
