@@ -12,18 +12,20 @@ root=$(cd "$(dirname "$0")" && pwd)
 run=$root/run
 initlog=スキャナ保存ヘルパーイベントログ初期設定.exe
 mkdir -p "$run/Tools" "$run/eventlog"
-cp -r "$root/005_Resources/src/bin/Debug/net48/." "$run/"
-cp -r "$root/002_DocumentScanForm/src/bin/Debug/net48/." "$run/Tools/"
+cp -r "$root/005_Resources/src/bin/Debug/net48/." "$root/002_DocumentScanForm/src/bin/Debug/net48/." "$run/"
+# Mono starts the scan program (no shell) from an executable file named exactly Tools\DocumentScanForm.exe
+# beside its libraries, and InitLog (shell start) as Tools/<InitLog>.exe; the menu's File.Exists sees
+# the flat names.
+for f in DocumentScanForm.exe DocumentScanForm.exe.config; do cp "$run/$f" "$run/Tools\\$f"; done
+chmod +x "$run/Tools\\DocumentScanForm.exe"
 cp "$root/003_InitLog/src/bin/Debug/net48/$initlog" "$run/Tools/"
-# Mono starts Tools\X.exe as Tools/X.exe, but File.Exists maps no relative backslash path:
-# flat files named exactly Tools\X.exe answer the menu's existence checks.
-for f in DocumentScanForm.exe "$initlog"; do cp "$run/Tools/$f" "$run/Tools\\$f"; done
-export MONO_IOMAP=all MONO_EVENTLOG_TYPE="local:$run/eventlog" LD_PRELOAD="$run/Tools/libgcicamera.so"
+cp "$run/Tools/$initlog" "$run/Tools\\$initlog"
+export MONO_IOMAP=all MONO_EVENTLOG_TYPE="local:$run/eventlog" LD_PRELOAD="$run/libgcicamera.so"
 export STUB_CAMERA_JPEG="${STUB_CAMERA_JPEG-$root/stubs/camera/sample.jpg}"
 cd "$run"
 case "$1" in
   menu) exec mono App.exe ;;
-  scan) shift; exec mono Tools/DocumentScanForm.exe "$@" ;;
+  scan) shift; exec mono DocumentScanForm.exe "$@" ;;
   initlog) exec mono "Tools/$initlog" ;;
   *) echo "usage: $0 menu | scan CAMERA RESOLUTION FOLDER | initlog" >&2; exit 2 ;;
 esac
