@@ -12,20 +12,21 @@ root=$(cd "$(dirname "$0")" && pwd)
 run=$root/run
 initlog=スキャナ保存ヘルパーイベントログ初期設定.exe
 mkdir -p "$run/Tools" "$run/eventlog"
-cp -r "$root/005_Resources/src/bin/Debug/net48/." "$root/002_DocumentScanForm/src/bin/Debug/net48/." "$run/"
-# Mono starts the scan program (no shell) from an executable file named exactly Tools\DocumentScanForm.exe
-# beside its libraries, and InitLog (shell start) as Tools/<InitLog>.exe; the menu's File.Exists sees
-# the flat names.
-for f in DocumentScanForm.exe DocumentScanForm.exe.config; do cp "$run/$f" "$run/Tools\\$f"; done
-chmod +x "$run/Tools\\DocumentScanForm.exe"
+cp -r "$root/005_Resources/src/bin/Debug/net48/." "$run/"
+cp -r "$root/002_DocumentScanForm/src/bin/Debug/net48/." "$run/Tools/"
 cp "$root/003_InitLog/src/bin/Debug/net48/$initlog" "$run/Tools/"
-cp "$run/Tools/$initlog" "$run/Tools\\$initlog"
-export MONO_IOMAP=all MONO_EVENTLOG_TYPE="local:$run/eventlog" LD_PRELOAD="$run/libgcicamera.so"
+# The menu's File.Exists maps no relative path and looks for files named exactly Tools\X.exe. Mono
+# starts such a name only when the executable Tools/X.exe exists too, then runs the flat file and
+# reads the flat Tools\X.exe.config; the camera stand-in, preloaded, is found by its soname.
+for f in DocumentScanForm.exe DocumentScanForm.exe.config "$initlog"; do
+  chmod +x "$run/Tools/$f"; cp "$run/Tools/$f" "$run/Tools\\$f"
+done
+export MONO_IOMAP=all MONO_EVENTLOG_TYPE="local:$run/eventlog" LD_PRELOAD="$run/Tools/libgcicamera.so"
 export STUB_CAMERA_JPEG="${STUB_CAMERA_JPEG-$root/stubs/camera/sample.jpg}"
 cd "$run"
 case "$1" in
   menu) exec mono App.exe ;;
-  scan) shift; exec mono DocumentScanForm.exe "$@" ;;
+  scan) shift; exec mono Tools/DocumentScanForm.exe "$@" ;;
   initlog) exec mono "Tools/$initlog" ;;
   *) echo "usage: $0 menu | scan CAMERA RESOLUTION FOLDER | initlog" >&2; exit 2 ;;
 esac
