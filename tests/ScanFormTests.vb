@@ -49,12 +49,14 @@ Public Class ScanFormTests
     <Fact>
     Public Sub RestartDropsTheStillAndStopStartSwitchesTheCamera()
         Dim output = NewFolder()
-        Dim lines = Scan("enter,space,stopstart,stopstart", output)
+        Dim lines = Scan("enter,space,stopstart,stopstart,resolutions 640×480;1920×1080;1280×720", output)
         Assert.Equal({
             $"STATE 撮影した画像は使用しませんでした。|停止(&S)|True|False|{Camera}|1280×720|0",
             $"STATE 撮影した画像は使用しませんでした。|開始(&S)|True|True|{Camera}|1280×720|0",
             $"STATE 撮影した画像は使用しませんでした。|停止(&S)|True|False|{Camera}|1280×720|0"}, lines.Skip(2).Take(3))
         Assert.Empty(Directory.GetFiles(output))
+        ' The chosen camera's resolutions are listed largest first.
+        Assert.Contains("RESOLUTIONS 1920×1080;1280×720;640×480", lines)
     End Sub
 
     <Fact>

@@ -4,7 +4,8 @@ Imports System.Reflection
 ''' Runs the scan program's own ScanForm with this process's three arguments, as the program runs
 ''' it, then carries out the steps that SCAN_DRIVER_STEPS lists (comma-separated) on the UI thread:
 ''' enter and space (the keys: スナップショット or 切り出し保存, and やり直し), uncheck N (untick
-''' box N, or all), stopstart (停止 / 開始), wait. Before each step and at the end it prints the
+''' box N, or all), stopstart (停止 / 開始), resolutions A;B;.. (the selected camera's list, as if
+''' CameraInfo.dat had listed them, then reselected), wait. Before each step and at the end it prints the
 ''' status line and the state of the controls; message boxes are answered Yes and printed. Then it closes the form,
 ''' which prints the chosen camera and resolution. With SCAN_DRIVER_STEPS=echo it stands in for the
 ''' scan program that the menu starts: it writes its arguments to ScanDriverArgs.txt and prints
@@ -74,6 +75,10 @@ Module ScanDriver
                 Next
             Case "stopstart"
                 start.PerformClick()
+            Case "resolutions"
+                CType(Member("cameraList"), Dictionary(Of String, List(Of String)))(CStr(camera.SelectedItem)) = parts(1).Split(";"c).ToList()
+                form.GetType().GetMethod("cmbCameraList_SelectedIndexChanged", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(form, {camera, EventArgs.Empty})
+                Console.WriteLine("RESOLUTIONS " & String.Join(";", resolution.Items.Cast(Of String)()))
         End Select
     End Sub
 End Module
