@@ -63,6 +63,7 @@ Partial Class StorageHelperForm
         'dtDate
         '
         Me.dtDate.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.dtDate.Font = New System.Drawing.Font("MS UI Gothic", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.dtDate.Location = New System.Drawing.Point(770, 34)
         Me.dtDate.Name = "dtDate"
         Me.dtDate.TabIndex = 1
@@ -126,7 +127,7 @@ Partial Class StorageHelperForm
         '
         'StorageHelperForm
         '
-        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 12.0!)
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(8.0!, 16.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.CancelButton = Me.btnClose
         Me.ClientSize = New System.Drawing.Size(957, 444)
