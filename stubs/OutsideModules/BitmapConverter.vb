@@ -11,14 +11,14 @@ Namespace OpenCvSharp.Extensions
 
         ''' <summary>Copies an 8-bit Mat (grey, BGR or BGRA) into a new Bitmap.</summary>
         Public Shared Function ToBitmap(src As Global.OpenCvSharp.Mat) As Bitmap
-            Dim four = src.Channels() = 4
-            Using bgr As New Global.OpenCvSharp.Mat
+            Using gray As New Global.OpenCvSharp.Mat
+                ' Only grey needs converting; BGR and BGRA are copied from src as they are.
+                Dim bgr = src
                 If src.Channels() = 1 Then
-                    Global.OpenCvSharp.Cv2.CvtColor(src, bgr, Global.OpenCvSharp.ColorConversionCodes.GRAY2BGR)
-                Else
-                    src.CopyTo(bgr)
+                    Global.OpenCvSharp.Cv2.CvtColor(src, gray, Global.OpenCvSharp.ColorConversionCodes.GRAY2BGR)
+                    bgr = gray
                 End If
-                Dim bmp As New Bitmap(bgr.Cols, bgr.Rows, If(four, PixelFormat.Format32bppArgb, PixelFormat.Format24bppRgb))
+                Dim bmp As New Bitmap(bgr.Cols, bgr.Rows, If(bgr.Channels() = 4, PixelFormat.Format32bppArgb, PixelFormat.Format24bppRgb))
                 Dim data = bmp.LockBits(New Rectangle(0, 0, bmp.Width, bmp.Height), ImageLockMode.WriteOnly, bmp.PixelFormat)
                 Dim row(CInt(bgr.Cols * bgr.ElemSize()) - 1) As Byte
                 For y = 0 To bgr.Rows - 1
