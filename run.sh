@@ -4,9 +4,9 @@
 #   ./run.sh scan CAMERA RESOLUTION FOLDER      the scan program, as the menu starts it
 #   ./run.sh initlog                            the event-log set-up tool
 # It lays the built programs out in run/ (copying only what the build changed), where the menu's
-# relative names Tools\DocumentScanForm.exe and Tools\<InitLog>.exe resolve under Mono, keeps the event log in run/eventlog, and puts the
-# camera stand-in (stubs/camera) in front of /dev/video0 with the picture STUB_CAMERA_JPEG names
-# (default: stubs/camera/sample.jpg; set it empty for "no camera").
+# relative names Tools\DocumentScanForm.exe and Tools\<InitLog>.exe resolve under Mono, keeps the
+# event log in run/eventlog, and puts the camera stand-in (stubs/camera) in front of /dev/video0
+# with the picture STUB_CAMERA_JPEG names (default: stubs/camera/sample.jpg; empty: no camera).
 set -e
 root=$(cd "$(dirname "$0")" && pwd)
 run=$root/run
