@@ -28,6 +28,9 @@ Public Class ExcelEditorClass
 	Private _NowSheetIndex As String = ""
 	Private _IsSheetAdd As Boolean = False
 	Private Const _ConResouceDefault As String = "<?xml version=""1.0"" encoding=""UTF-8"" standalone=""yes""?><Relationships xmlns=""http://schemas.openxmlformats.org/package/2006/relationships""></Relationships>"
+	Private ReadOnly _ConAfterHyperlinks As String() = {"printOptions", "pageMargins", "pageSetup", "headerFooter", "rowBreaks", "colBreaks",
+		"customProperties", "cellWatches", "ignoredErrors", "smartTags", "drawing", "legacyDrawing", "legacyDrawingHF", "picture",
+		"oleObjects", "controls", "webPublishItems", "tableParts", "extLst"}
 	Private _StyleHyperLink As String = "0"
 	Private _StyleDate As String = "0"
 	Private _StyleAmount As String = "0"
@@ -54,7 +57,7 @@ Public Class ExcelEditorClass
 	End Function
 
 	Public Sub LastAbend()
-		' Keeps a read handle on the source file until Close. Other processes can read it but
+		' Keeps a read handle on the source file until Close or Dispose. Other processes can read it but
 		' not write it in the meantime.
 		_ExcelFileStrem = IO.File.Open(_xlsxFilePath, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read)
 		InitData()
@@ -74,9 +77,9 @@ Public Class ExcelEditorClass
 			If columnValue.DataType = DataType.Empty Then
 				Continue For
 			End If
-			' The column letter is 'A' plus the list index, so index 2 gives C. Empty entries
-			' are skipped but still use up their letter.
-			Dim cellName As String = Chr(&H41 + i) + _LastRow.ToString
+			' The column letters follow the list index, so index 2 gives C and index 26 gives AA.
+			' Empty entries are skipped but still use up their letter.
+			Dim cellName As String = If(i >= 26, Chr(&H40 + i \ 26), "") + Chr(&H41 + i Mod 26) + _LastRow.ToString
 			Dim cell1 As Xml.XmlElement = _DocSheet.CreateElement("c", rowElement.NamespaceURI)
 			SetAttribute(_DocSheet, cell1, "r", cellName)
 			rowElement.AppendChild(cell1)
@@ -129,6 +132,13 @@ Public Class ExcelEditorClass
 						Dim idStr As String = "rId" + _HyperLinkMaxID.ToString()
 						'リンクの設定
 						Dim tmp = _DocSheet.GetElementsByTagName("hyperlinks")(0)
+						If tmp Is Nothing Then
+							' A sheet without links has no hyperlinks element. It goes before the first
+							' element that the schema orders after it.
+							tmp = _DocSheet.CreateElement("hyperlinks", _DocSheet.DocumentElement.NamespaceURI)
+							_DocSheet.DocumentElement.InsertBefore(tmp, _DocSheet.DocumentElement.ChildNodes.Cast(Of Xml.XmlNode).
+								FirstOrDefault(Function(n) _ConAfterHyperlinks.Contains(n.LocalName)))
+						End If
 						Dim tmpHyperLink = _DocSheet.CreateElement("hyperlink", tmp.NamespaceURI)
 						SetAttribute(_DocSheet, tmpHyperLink, "ref", cellName)
 						SetAttribute(_DocSheet, tmpHyperLink, "r:id", idStr, tmp.GetNamespaceOfPrefix("r"))
@@ -145,9 +155,9 @@ Public Class ExcelEditorClass
 					End If
 
 				Case DataType.Date
-					' Stored as an OLE serial day number. The date style makes it display as a
-					' date.
-					valueElement.AppendChild(_DocSheet.CreateTextNode(columnValue.ValueDate.ToOADate.ToString))
+					' Stored as an OLE serial day number with a point for the decimals. The date style
+					' makes it display as a date.
+					valueElement.AppendChild(_DocSheet.CreateTextNode(columnValue.ValueDate.ToOADate.ToString(Globalization.CultureInfo.InvariantCulture)))
 				Case DataType.Numeric
 					valueElement.AppendChild(_DocSheet.CreateTextNode(columnValue.Value))
 			End Select
@@ -203,11 +213,14 @@ Public Class ExcelEditorClass
 
 	Private Sub InitData()
 		_DocWorkbook = GetXMLDocument("xl\workbook.xml")
-		For Each workSheet As Xml.XmlElement In _DocWorkbook.GetElementsByTagName("sheets")(0).ChildNodes
-			_RegistSheet.Add(workSheet.Attributes("name").Value, workSheet.Attributes("sheetId").Value)
-		Next
-
 		_DocWorkbookRes = GetXMLDocument("xl\_rels\workbook.xml.rels")
+		For Each workSheet As Xml.XmlElement In _DocWorkbook.GetElementsByTagName("sheets")(0).ChildNodes
+			' A sheet's part is the target of its relationship. Its number can differ from the
+			' sheet id once sheets were deleted or reordered.
+			Dim relation = _DocWorkbookRes.GetElementsByTagName("Relationship").Cast(Of Xml.XmlElement).
+				First(Function(r) r.GetAttribute("Id") = workSheet.GetAttribute("id", workSheet.GetNamespaceOfPrefix("r")))
+			_RegistSheet.Add(workSheet.Attributes("name").Value, Regex.Match(relation.GetAttribute("Target"), "sheet(\d+)\.xml").Groups(1).Value)
+		Next
 
 		_DocSharedStrings = GetXMLDocument("xl\sharedStrings.xml")
 		For Each str As Object In _DocSharedStrings.GetElementsByTagName("si")
@@ -274,6 +287,7 @@ Public Class ExcelEditorClass
 
 		For i = 0 To cellXfList.Count - 1
 			If cellXfList(i).Attributes("numFmtId").Value = "5" AndAlso
+				 cellXfList(i).Attributes("applyNumberFormat") IsNot Nothing AndAlso
 				 cellXfList(i).Attributes("applyNumberFormat").Value = "1" AndAlso
 				 cellXfList(i).Attributes("fillId").Value = "0" Then
 				_StyleAmount = i.ToString
@@ -324,7 +338,12 @@ Public Class ExcelEditorClass
 				_NowSheetIndex = _RegistSheet(SheetName)
 			Else
 				'シートの新規生成
-				_NowSheetIndex = (_RegistSheet.Count + 1).ToString
+				' The new sheet id and part number are above every sheet id and part number in use.
+				Dim lastIndex As Integer = 0
+				For Each workSheet As Xml.XmlElement In _DocWorkbook.GetElementsByTagName("sheets")(0).ChildNodes
+					lastIndex = Math.Max(lastIndex, Math.Max(CInt(workSheet.GetAttribute("sheetId")), CInt(_RegistSheet(workSheet.GetAttribute("name")))))
+				Next
+				_NowSheetIndex = (lastIndex + 1).ToString
 				_RegistSheet.Add(SheetName, _NowSheetIndex)
 				_IsSheetAdd = True
 				Dim myDLL As [Assembly] = Assembly.GetExecutingAssembly
@@ -348,6 +367,13 @@ Public Class ExcelEditorClass
 							 "http://schemas.openxmlformats.org/officeDocument/2006/relationships/worksheet")
 				SetAttribute(_DocWorkbookRes, newRelationsip, "Target", String.Format("worksheets/sheet{0}.xml", _NowSheetIndex))
 				relationshipsNode.AppendChild(newRelationsip)
+				'コンテンツタイプにシート追加
+				Dim docContentTypes = GetXMLDocument("[Content_Types].xml")
+				Dim newOverride = docContentTypes.CreateElement("Override", docContentTypes.DocumentElement.NamespaceURI)
+				SetAttribute(docContentTypes, newOverride, "PartName", String.Format("/xl/worksheets/sheet{0}.xml", _NowSheetIndex))
+				SetAttribute(docContentTypes, newOverride, "ContentType", "application/vnd.openxmlformats-officedocument.spreadsheetml.worksheet+xml")
+				docContentTypes.DocumentElement.AppendChild(newOverride)
+				docContentTypes.Save(GetFullPath("[Content_Types].xml"))
 				'シート情報の追加
 				Dim sheetNode = _DocWorkbook.GetElementsByTagName("sheets")(0)
 				Dim newSheet = _DocWorkbook.CreateElement("sheet", sheetNode.NamespaceURI)
@@ -411,6 +437,9 @@ Public Class ExcelEditorClass
 
 	Protected Overridable Sub Dispose(ByVal disposing As Boolean)
 		If Not Me.disposedValue Then
+			If disposing AndAlso _ExcelFileStrem IsNot Nothing Then
+				_ExcelFileStrem.Close()
+			End If
 			Me.disposedValue = True
 		End If
 	End Sub

@@ -93,17 +93,19 @@ Public Class StorageHelperForm
         If Not File.Exists(book) Then
             File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Template", RegisterFileName), book)
         End If
-        Dim editor As New ExcelEditorClass(Path.Combine(Path.GetTempPath(), "ScannerStorageHelper_" & Guid.NewGuid().ToString("N")))
-        If Not editor.OpenExcelFile(book) Then
-            Throw New IOException("台帳の作業フォルダーを作成できませんでした。")
-        End If
-        editor.AddNewRow(New List(Of ExcelEditorClass.ColumnData) From {
-            New ExcelEditorClass.ColumnData With {.DataType = ExcelEditorClass.DataType.Date, .ValueDate = tradeDate},
-            New ExcelEditorClass.ColumnData With {.DataType = ExcelEditorClass.DataType.Numeric, .Value = amount.ToString(), .IsCamma = True},
-            New ExcelEditorClass.ColumnData With {.DataType = ExcelEditorClass.DataType.String, .Value = client},
-            New ExcelEditorClass.ColumnData With {.DataType = ExcelEditorClass.DataType.Link, .Value = Path.GetFileName(fileName), .ValueHyperLink = fileName}
-        }, $"{tradeDate.Year}年")
-        editor.Close()
+        ' 失敗しても台帳を開いたままにしない
+        Using editor As New ExcelEditorClass(Path.Combine(Path.GetTempPath(), "ScannerStorageHelper_" & Guid.NewGuid().ToString("N")))
+            If Not editor.OpenExcelFile(book) Then
+                Throw New IOException("台帳の作業フォルダーを作成できませんでした。")
+            End If
+            editor.AddNewRow(New List(Of ExcelEditorClass.ColumnData) From {
+                New ExcelEditorClass.ColumnData With {.DataType = ExcelEditorClass.DataType.Date, .ValueDate = tradeDate},
+                New ExcelEditorClass.ColumnData With {.DataType = ExcelEditorClass.DataType.Numeric, .Value = amount.ToString(), .IsCamma = True},
+                New ExcelEditorClass.ColumnData With {.DataType = ExcelEditorClass.DataType.String, .Value = client},
+                New ExcelEditorClass.ColumnData With {.DataType = ExcelEditorClass.DataType.Link, .Value = Path.GetFileName(fileName), .ValueHyperLink = fileName}
+            }, $"{tradeDate.Year}年")
+            editor.Close()
+        End Using
     End Sub
 
     Private Sub AddClient(client As String)
