@@ -59,6 +59,19 @@ Public Class ControlTests
     End Sub
 
     <Fact>
+    Public Sub DatePickerKeepsTheDesignedFormatAndShowsItAgainAfterABlank()
+        Using picker As New FocusDateTimePicker
+            picker.CustomFormat = "yyyy/MM/dd"
+            CallPrivate(picker, "OnEnter", EventArgs.Empty)
+            Assert.Equal("yyyy/MM/dd", picker.CustomFormat)
+            picker.SetNothingValue()
+            Assert.Equal(" ", picker.CustomFormat)
+            CallPrivate(picker, "OnValueChanged", EventArgs.Empty)
+            Assert.Equal("yyyy/MM/dd", picker.CustomFormat)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ZoomPictureBoxZoomsWithTheWheelAndDrags()
         Using form As New Form With {.ClientSize = New Size(400, 300), .StartPosition = FormStartPosition.Manual, .Location = New Point(0, 0)}
             Dim box As New ZoomPictuerBox With {.Size = New Size(400, 300)}

@@ -47,6 +47,14 @@ Public Class MenuTests
         End Try
         Assert.Equal("OK", File.ReadAllText(Path.Combine(folder, "initResult.txt")))
         Assert.True(Directory.Exists(Path.Combine(logFolder, "Application", "ScannerStorageHelper")))
+        ' A set-up tool that writes no result is reported before the program ends.
+        Dim broken = ProgramFolder(InitLogName, SamplePicture)
+        Using menu As New MenuForm
+            Dim result = True
+            Dim dialogs = AnswerDialogs(Sub() InFolder(broken, Sub() result = menu.CheckEventLog("ScannerStorageHelper")))
+            Assert.StartsWith("イベントログの初期設定に失敗しました。", dialogs.Last())
+            Assert.False(result)
+        End Using
     End Sub
 
     <Fact>

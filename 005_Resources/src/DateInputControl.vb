@@ -34,7 +34,7 @@ Public Class DateInputControl
         If Char.IsDigit(e.KeyChar) Then
             ' Caret after one digit: a leading 1 may only become 10 to 12.
             If txtMonth.SelectionStart = 1 Then
-                If txtMonth.Value > 2 Then
+                If txtMonth.Value > 1 Then
                     e.Handled = True
                     Return
                 End If
@@ -87,8 +87,9 @@ Public Class DateInputControl
                             e.Handled = True
                             Return
                         End If
-                    Case 4, 6, 9, 10
-                        If txtDay.Value = 3 AndAlso e.KeyChar <> "0" AndAlso e.KeyChar <> "1" Then
+                    ' 30-day months end at 30.
+                    Case 4, 6, 9, 11
+                        If txtDay.Value = 3 AndAlso e.KeyChar <> "0" Then
                             e.Handled = True
                             Return
                         End If

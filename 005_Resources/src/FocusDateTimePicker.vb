@@ -77,7 +77,9 @@ Public Class FocusDateTimePicker
     ''' Nothing設定用
     ''' </summary>
     Public Sub SetNothingValue()
-        ' A single space as the format shows an empty field, but Value keeps its date.
+        ' A single space as the format shows an empty field, but Value keeps its date. The
+        ' format it replaces is kept to be shown again.
+        If CustomFormat <> " " Then _Custom = CustomFormat
         CustomFormat = " "
         Invalidate()
     End Sub
@@ -123,7 +125,7 @@ Public Class FocusDateTimePicker
     Protected Overrides Sub OnValueChanged(eventargs As System.EventArgs)
         ' Reapplying the stored format on any value change undoes the blank display set by
         ' SetNothingValue, so the date shows again once it changes.
-        If Format = DateTimePickerFormat.Custom Then
+        If Format = DateTimePickerFormat.Custom AndAlso CustomFormat = " " Then
             CustomFormat = _Custom
             Invalidate()
         End If
@@ -136,7 +138,7 @@ Public Class FocusDateTimePicker
     ''' </summary>
     ''' <param name="e">イベント引数</param>
     Protected Overrides Sub OnEnter(e As System.EventArgs)
-        If Format = DateTimePickerFormat.Custom Then
+        If Format = DateTimePickerFormat.Custom AndAlso CustomFormat = " " Then
             CustomFormat = _Custom
         End If
         ' Repainting on entry and on focus loss switches the highlight colour on and off.

@@ -84,6 +84,7 @@ Public Class MenuForm
     End Function
 
     Public Function CheckEventLog(ByVal SERVICE_NAME As String) As Boolean
+        Dim errorMessage = String.Empty
         Try
             If My.Settings.LicenseKey = "118840868" Then
                 Using _form = New HowToUseForm
@@ -107,13 +108,13 @@ Public Class MenuForm
                 End If
                 _Process.Start()
                 _Process.WaitForExit()
+                _Process.Close()
+                _Process.Dispose()
                 ' Only the exact text "OK" counts as success; the relative paths resolve against
                 ' the current working directory.
                 If File.ReadAllText("initResult.txt") = "OK" Then
                     Return True
                 Else
-                    _Process.Close()
-                    _Process.Dispose()
                     If File.Exists("initResult.txt") Then
                         File.Delete("initResult.txt")
                     End If
@@ -121,7 +122,12 @@ Public Class MenuForm
             Else
                 Return True
             End If
-        Catch ex As Exception : End Try
+        Catch ex As Exception
+            errorMessage = vbNewLine & ex.Message
+        End Try
+        ' Reached only when the set-up tool failed; the program ends after this message.
+        MessageBoxEx.Show(Me, "イベントログの初期設定に失敗しました。" & errorMessage, "起動エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Return False
     End Function
     Private Sub MenuForm_Shown(sender As Object, e As EventArgs) Handles MyBase.Shown
         If My.Settings.ImageFolder.Equals(String.Empty) Then
@@ -151,11 +157,10 @@ Public Class MenuForm
     End Sub
 
     ''' <summary>
-    ''' End stops the process without raising FormClosed, so the end-of-app log is written only when
-    ''' the window is closed normally.
+    ''' Closing the menu ends the program and raises FormClosed, which writes the end-of-app log.
     ''' </summary>
     Private Sub Button5_Click(sender As Object, e As EventArgs) Handles btnClose.Click
-        End
+        Close()
     End Sub
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles btnCamCut.Click

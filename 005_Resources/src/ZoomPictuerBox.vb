@@ -222,13 +222,15 @@ Public Class ZoomPictuerBox
                 ' is added on each side, so (10,10,20,20) at rate 2 draws at (X+18,Y+18) with size
                 ' 44x44.
                 Dim rate As Double = imageRatio * zoomRate
-                For Each r As Rectangle In test
-                    e.Graphics.DrawRectangle(New Pen(Color.Red, 1), New Rectangle( _
-                                             CInt(drawRectangle.X + ((r.Left - 1) * rate)), _
-                                             CInt(drawRectangle.Y + ((r.Top - 1) * rate)), _
-                                             CInt((r.Width + 2) * rate), _
-                                             CInt((r.Height + 2) * rate)))
-                Next
+                Using pen As New Pen(Color.Red, 1)
+                    For Each r As Rectangle In test
+                        e.Graphics.DrawRectangle(pen, New Rectangle( _
+                                                 CInt(drawRectangle.X + ((r.Left - 1) * rate)), _
+                                                 CInt(drawRectangle.Y + ((r.Top - 1) * rate)), _
+                                                 CInt((r.Width + 2) * rate), _
+                                                 CInt((r.Height + 2) * rate)))
+                    Next
+                End Using
             End If
         Catch ex As Exception
         End Try
@@ -242,7 +244,11 @@ Public Class ZoomPictuerBox
     Private Sub NordaTroPictuerBoxEx_ParentChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.ParentChanged
         Try
             If Parent IsNot Nothing Then
-                ' Cleared so Setting hooks the wheel handler on the root of the new parent chain.
+                ' Unhooked from the old root and cleared so Setting hooks the wheel handler on the
+                ' root of the new parent chain.
+                If ownerForm IsNot Nothing Then
+                    RemoveHandler ownerForm.MouseWheel, AddressOf NordaTroPictuerBoxEx_MouseWheel
+                End If
                 ownerForm = Nothing
                 Setting()
             End If
