@@ -35,6 +35,31 @@ Public Class ScanFormTests
     End Sub
 
     <Fact>
+    Public Sub SaveCutsTheStillTheAreasWerePickedOnAfterThePictureChanged()
+        Dim output = NewFolder()
+        Dim picture = Path.Combine(NewFolder(), "camera.jpg")
+        Dim blank = Path.Combine(NewFolder(), "blank.jpg")
+        File.Copy(SamplePicture, picture)
+        Using sample As New Bitmap(SamplePicture), black As New Bitmap(sample.Width, sample.Height)
+            black.Save(blank, Imaging.ImageFormat.Jpeg)
+        End Using
+        Dim lines = Scan($"enter,picture {blank},enter", output, picture:=picture)
+        Assert.Contains($"STATE 3枚の証票を保存フォルダーに保存しました。|停止(&S)|True|False|{Camera}|1280×720|0", lines)
+        For Each image In Saved(output)
+            Assert.True(image.GetPixel(image.Width \ 2, image.Height - 20).GetBrightness() > 0.8)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub CheckBoxesStayOnTheirOwnDocumentsWhenTheWindowIsResized()
+        ' Resized with a still shown, and the same still taken again at the new size.
+        Dim lines = Scan("enter,resize 1000×700,checks,space,enter,checks", NewFolder())
+        Dim places = lines.Where(Function(l) l.StartsWith("CHECKS ")).Select(Function(l) l.Substring(7).Split(";"c, ","c).Select(AddressOf Integer.Parse).ToList()).ToList()
+        Assert.Equal(6, places(0).Count)
+        Assert.All(places(0).Zip(places(1), Function(a, b) Math.Abs(a - b)), Sub(d) Assert.InRange(d, 0, 1))
+    End Sub
+
+    <Fact>
     Public Sub SaveCutsOnlyTheTickedDocumentsOrTheWholePictureWhenAsked()
         Dim output = NewFolder()
         Dim lines = Scan("enter,uncheck 0,enter,enter,uncheck all,enter", output)

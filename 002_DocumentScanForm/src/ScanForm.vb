@@ -236,9 +236,9 @@ Public Class ScanForm
         If backgroundWorker2.IsBusy Then
             backgroundWorker2.CancelAsync()
         End If
-        ' Gives the worker time to see the cancellation before _capture and _frame, which DoWork
-        ' uses, are disposed.
-        Threading.Thread.Sleep(200)
+        ' Waits until the worker has seen the cancellation and left its grab and decode, before
+        ' _capture and _frame, which DoWork uses, are disposed.
+        workerStopped.WaitOne()
 
         If _capture IsNot Nothing Then
             _capture.Dispose()
@@ -274,6 +274,7 @@ Public Class ScanForm
             ' The worker is disposed only on close; otherwise CameraOn runs it again.
             backgroundWorker2.Dispose()
             backgroundWorker2 = Nothing
+            workerStopped.Dispose()
         End If
 
         GC.Collect()
@@ -285,6 +286,8 @@ Public Class ScanForm
     Private _bmp As Bitmap
     Private _graphic As Graphics
     Private WithEvents backgroundWorker2 As New System.ComponentModel.BackgroundWorker With {.WorkerReportsProgress = True, .WorkerSupportsCancellation = True}
+    ''' <summary>Set while backgroundWorker2 is not using _capture and _frame.</summary>
+    Private workerStopped As New Threading.ManualResetEvent(True)
     ''' <summary>
     ''' xH and yH are the letterbox offsets, xx and yy the drawn size, and imageRatio the
     ''' image-to-screen scale set by setsize.
@@ -343,19 +346,24 @@ Public Class ScanForm
         _graphic = Me.picOriginImage.CreateGraphics
 
         setsize()
+        workerStopped.Reset()
         backgroundWorker2.RunWorkerAsync()
     End Sub
     Private Sub backgroundWorker2_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles backgroundWorker2.DoWork
-        Do Until backgroundWorker2.CancellationPending
-            _capture.Grab()
-            ' Decodes into the existing _frame buffer that _bmp wraps, so the preview bitmap
-            ' changes in place.
-            NativeMethods.videoio_VideoCapture_operatorRightShift_Mat(_capture.CvPtr, _frame.CvPtr)
-            backgroundWorker2.ReportProgress(0)
+        Try
+            Do Until backgroundWorker2.CancellationPending
+                _capture.Grab()
+                ' Decodes into the existing _frame buffer that _bmp wraps, so the preview bitmap
+                ' changes in place.
+                NativeMethods.videoio_VideoCapture_operatorRightShift_Mat(_capture.CvPtr, _frame.CvPtr)
+                backgroundWorker2.ReportProgress(0)
 
-            ' The 100 ms pause limits the preview to about ten frames a second.
-            Threading.Thread.Sleep(100)
-        Loop
+                ' The 100 ms pause limits the preview to about ten frames a second.
+                Threading.Thread.Sleep(100)
+            Loop
+        Finally
+            workerStopped.Set()
+        End Try
     End Sub
 
     Private Sub backgroundWorker2_ProgressChanged(ByVal sender As Object, ByVal e As System.ComponentModel.ProgressChangedEventArgs) Handles backgroundWorker2.ProgressChanged
@@ -384,7 +392,7 @@ Public Class ScanForm
                 setsize()
 
                 For Each chk As CheckBox In picOriginImage.Controls
-                    Dim point = cutboxs(CInt(chk.Tag))(0)
+                    Dim point = cutboxs(CInt(chk.Name))(0)
                     chk.Location = New Point(CInt(point.X * imageRatio + xH), CInt(point.Y * imageRatio + yH))
                 Next
             Else
@@ -420,7 +428,11 @@ Public Class ScanForm
 
     Private Sub SnapShot()
         backgroundWorker2.CancelAsync()
-        _capture.Read(_frame)
+        ' The worker must be done with _capture and _frame before they are read here.
+        workerStopped.WaitOne()
+        ' Only the live preview takes a new frame; a shown still keeps the frame its areas
+        ' were picked on, for cutting.
+        If Me.picOriginImage.SizeMode = PictureBoxSizeMode.Normal Then _capture.Read(_frame)
 
         If Not _frame.Empty Then
             ' SizeMode doubles as the state flag: Normal means live preview, Zoom means a still is
@@ -430,8 +442,12 @@ Public Class ScanForm
                 picOriginImage.SizeMode = PictureBoxSizeMode.Zoom
                 ' Zoom centres and scales the same way as setsize, so check boxes and polygons
                 ' placed with imageRatio line up with the still.
-                picOriginImage.Image = BitmapConverter.ToBitmap(_frame).Clone
-                SetImage(_frame.Clone)
+                Using still = BitmapConverter.ToBitmap(_frame)
+                    picOriginImage.Image = still.Clone
+                End Using
+                Using still = _frame.Clone
+                    SetImage(still)
+                End Using
                 btnSnapShot.Text = "切り出し保存" & vbCrLf & "[ENTER]"
                 btnRestart.Enabled = True
 
@@ -504,6 +520,7 @@ Public Class ScanForm
                 End If
             End If
         Catch ex As Exception
+            ToolStripStatusLabel1.Text = "証票の認識時にエラーが発生しました。" & ex.Message
             Me.Update()
             Me.Activate()
         End Try

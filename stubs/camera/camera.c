@@ -8,6 +8,7 @@
  *    mmap, munmap, select, poll and close calls on that device are answered here, every other
  *    call goes on to libc.
  * Its frames are MJPG: the bytes of the JPEG picture that STUB_CAMERA_JPEG names, at its own size.
+ * When that file is replaced by a picture of the same size, the next frame shows the new one.
  *
  * Under Mono every native library is loaded RTLD_GLOBAL, and the WinForms program has loaded
  * libgdiplus with the system's libjpeg (v62) before OpenCV, so OpenCV's JPEG calls would bind to
@@ -29,6 +30,7 @@
 #include <string.h>
 #include <sys/mman.h>
 #include <sys/select.h>
+#include <sys/stat.h>
 #include <sys/syscall.h>
 #include <unistd.h>
 
@@ -39,6 +41,7 @@
 static int cam_fd = -1;
 static unsigned char *jpeg;
 static size_t jpeg_size;
+static struct timespec jpeg_time;
 static int width, height;
 static unsigned int buffer_size;
 static unsigned int buffer_count;
@@ -55,6 +58,8 @@ static int load_picture(void)
     if (!path || !*path) return -1;
     FILE *f = fopen(path, "rb");
     if (!f) return -1;
+    struct stat st;
+    if (fstat(fileno(f), &st) == 0) jpeg_time = st.st_mtim;
     fseek(f, 0, SEEK_END);
     long size = ftell(f);
     fseek(f, 0, SEEK_SET);
@@ -102,6 +107,26 @@ int CameraInfo(void)
     fprintf(f, "%s\r\n%d/%d|30\r\n", CAMERA_NAME, width, height);
     fclose(f);
     return 0;
+}
+
+/* Takes up a changed picture file of the same size; the old picture stays when the new one can't be read. */
+static void follow_picture(void)
+{
+    struct stat st;
+    const char *path = getenv("STUB_CAMERA_JPEG");
+    if (!jpeg || !path || stat(path, &st) != 0 ||
+        (st.st_mtim.tv_sec == jpeg_time.tv_sec && st.st_mtim.tv_nsec == jpeg_time.tv_nsec)) return;
+    unsigned char *old = jpeg;
+    size_t old_size = jpeg_size;
+    int old_width = width, old_height = height;
+    unsigned int old_buffer_size = buffer_size;
+    jpeg = NULL;
+    if (load_picture() == 0 && width == old_width && height == old_height && buffer_size == old_buffer_size) {
+        free(old);
+        return;
+    }
+    free(jpeg);
+    jpeg = old, jpeg_size = old_size, width = old_width, height = old_height, buffer_size = old_buffer_size;
 }
 
 #define REAL(name) static __typeof__(name) *real_##name; if (!real_##name) real_##name = dlsym(RTLD_NEXT, #name)
@@ -229,6 +254,7 @@ static int camera_ioctl(unsigned long request, void *arg)
     }
     case VIDIOC_DQBUF: {
         struct v4l2_buffer *buf = arg;
+        follow_picture();
         for (unsigned int i = 0; i < buffer_count; i++) {
             if (!queued[i]) continue;
             queued[i] = 0;

@@ -5,7 +5,8 @@ Imports System.Reflection
 ''' it, then carries out the steps that SCAN_DRIVER_STEPS lists (comma-separated) on the UI thread:
 ''' enter and space (the keys: スナップショット or 切り出し保存, and やり直し), uncheck N (untick
 ''' box N, or all), stopstart (停止 / 開始), resolutions A;B;.. (the selected camera's list, as if
-''' CameraInfo.dat had listed them, then reselected), wait. Before each step and at the end it prints the
+''' CameraInfo.dat had listed them, then reselected), picture PATH (PATH's picture in front of the camera
+''' stand-in), resize W×H (the window), checks (prints the check boxes' places), wait. Before each step and at the end it prints the
 ''' status line and the state of the controls; message boxes are answered Yes and printed. Then it closes the form,
 ''' which prints the chosen camera and resolution. With SCAN_DRIVER_STEPS=echo it stands in for the
 ''' scan program that the menu starts: it writes its arguments to ScanDriverArgs.txt and prints
@@ -79,6 +80,13 @@ Module ScanDriver
                 CType(Member("cameraList"), Dictionary(Of String, List(Of String)))(CStr(camera.SelectedItem)) = parts(1).Split(";"c).ToList()
                 form.GetType().GetMethod("cmbCameraList_SelectedIndexChanged", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(form, {camera, EventArgs.Empty})
                 Console.WriteLine("RESOLUTIONS " & String.Join(";", resolution.Items.Cast(Of String)()))
+            Case "picture"
+                IO.File.Copy(parts(1), Environment.GetEnvironmentVariable("STUB_CAMERA_JPEG"), True)
+            Case "resize"
+                Dim size = parts(1).Split("×"c)
+                form.Size = New Drawing.Size(CInt(size(0)), CInt(size(1)))
+            Case "checks"
+                Console.WriteLine("CHECKS " & String.Join(";", CType(Member("checks"), List(Of CheckBox)).Select(Function(c) $"{c.Left},{c.Top}")))
         End Select
     End Sub
 End Module
