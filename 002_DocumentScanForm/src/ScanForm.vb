@@ -320,8 +320,8 @@ Public Class ScanForm
             Dim width As Double = widthHeight(0)
             Dim height As Double = widthHeight(1)
             ' カメラからキャプチャ開始
-            _capture.Set(CaptureProperty.FrameWidth, width)
-            _capture.Set(CaptureProperty.FrameHeight, height)
+            _capture.Set(VideoCaptureProperties.FrameWidth, width)
+            _capture.Set(VideoCaptureProperties.FrameHeight, height)
             _capture.FourCC = "MJPG"
 
             ' Bitmap に変換してキャプチャ画像を再表示
