@@ -87,13 +87,13 @@ Public Class MenuTests
             Using menu As New MenuForm
                 menu.Show()
                 ' The licence stand-in disables the button: the test begins behind that gate.
-                Dim errors = AnswerDialogs(Sub() InFolder(folder, Sub() CallPrivate(menu, "Button1_Click", menu, EventArgs.Empty)))
+                Dim errors = AnswerDialogs(Sub() InFolder(folder, Sub() CallPrivate(menu, "btnCamCut_Click", menu, EventArgs.Empty)))
                 Assert.True(errors.Count = 0, String.Join(" / ", errors))
                 Assert.Equal({"前のカメラ", "640×480", settings.ImageFolder}, File.ReadAllLines(Path.Combine(folder, "ScanDriverArgs.txt")))
                 Assert.Equal("Stand-in Document Camera", settings.UseCameraName)
                 Assert.Equal("1280×720", settings.UseResolution)
                 ' Without the program the menu says so and changes nothing.
-                Dim messages = AnswerDialogs(Sub() InFolder(NewFolder(), Sub() CallPrivate(menu, "Button1_Click", menu, EventArgs.Empty)))
+                Dim messages = AnswerDialogs(Sub() InFolder(NewFolder(), Sub() CallPrivate(menu, "btnCamCut_Click", menu, EventArgs.Empty)))
                 Assert.StartsWith("プログラム[DocumentScanForm.exe]が見つかりません。", messages.Single())
                 Assert.Equal("Stand-in Document Camera", settings.UseCameraName)
             End Using

@@ -202,7 +202,7 @@ Public Class ScanForm
 
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles btnStart.Click
+    Private Sub btnStart_Click(sender As Object, e As EventArgs) Handles btnStart.Click
         ' The button caption is the start/stop state, so changing the caption text breaks this
         ' test.
         If btnStart.Text = "開始(&S)" Then
@@ -421,7 +421,7 @@ Public Class ScanForm
         yH = CInt((Me.picOriginImage.Size.Height - yy) / 2)
     End Sub
 
-    Private Sub Button2_Click(sender As Object, e As EventArgs) Handles btnSnapShot.Click
+    Private Sub btnSnapShot_Click(sender As Object, e As EventArgs) Handles btnSnapShot.Click
         SnapShot()
 
     End Sub
@@ -437,7 +437,7 @@ Public Class ScanForm
         If Not _frame.Empty Then
             ' SizeMode doubles as the state flag: Normal means live preview, Zoom means a still is
             ' shown for selecting areas.
-            If Me.picOriginImage.SizeMode = PictureBoxSizeMode.Normal Then '撮影APP-->Button2_Click
+            If Me.picOriginImage.SizeMode = PictureBoxSizeMode.Normal Then '撮影
                 _graphic.Dispose()
                 picOriginImage.SizeMode = PictureBoxSizeMode.Zoom
                 ' Zoom centres and scales the same way as setsize, so check boxes and polygons
@@ -451,7 +451,7 @@ Public Class ScanForm
                 btnSnapShot.Text = "切り出し保存" & vbCrLf & "[ENTER]"
                 btnRestart.Enabled = True
 
-            ElseIf Me.picOriginImage.SizeMode = PictureBoxSizeMode.Zoom Then '切り出し--Button2_Click
+            ElseIf Me.picOriginImage.SizeMode = PictureBoxSizeMode.Zoom Then '切り出し
                 isDrawPolygon = False
                 Dim count As Integer = 0
                 ' With nothing checked, a confirmed save passes -1 to ImageCut for the whole
@@ -566,7 +566,7 @@ Public Class ScanForm
     ''' <summary>
     ''' Polygons are drawn here so they stay visible over the zoomed still.
     ''' </summary>
-    Private Sub PictureBox1_Paint(sender As Object, e As PaintEventArgs) Handles picOriginImage.Paint
+    Private Sub picOriginImage_Paint(sender As Object, e As PaintEventArgs) Handles picOriginImage.Paint
         Try
 
 

@@ -39,7 +39,7 @@ Public Class FocusButton
     ''' 機能キー表示
     ''' </summary>
     ''' <remarks>機能キーの内容をラベルっぽく表示します。</remarks>
-    Private Sub UnFocusButton_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
+    Private Sub FocusButton_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
         ' With no key text nothing extra is drawn, so the button looks like a plain Button.
         If FunctionKey = String.Empty Then Return
         Dim sz As SizeF = e.Graphics.MeasureString(FunctionKey, funcFont)
@@ -77,7 +77,7 @@ Public Class FocusButton
     ''' <summary>
     ''' 開放処理
     ''' </summary>
-    Private Sub UnFocusButton_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+    Private Sub FocusButton_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
         ' The font and brushes are created per instance, so each button frees its own.
         funcFont.Dispose()
         funcBrushback.Dispose()

@@ -143,14 +143,14 @@ Public Class MenuForm
 
     End Sub
 
-    Private Sub Button4_Click(sender As Object, e As EventArgs) Handles btnEmviroment.Click
+    Private Sub btnEmviroment_Click(sender As Object, e As EventArgs) Handles btnEmviroment.Click
         Using sfrm = New InitWizardForm
             sfrm.ShowDialog()
         End Using
 
     End Sub
 
-    Private Sub Button3_Click(sender As Object, e As EventArgs) Handles btnHelper.Click
+    Private Sub btnHelper_Click(sender As Object, e As EventArgs) Handles btnHelper.Click
         Using sfrm = New StorageHelperForm
             sfrm.ShowDialog(Me)
         End Using
@@ -159,11 +159,11 @@ Public Class MenuForm
     ''' <summary>
     ''' Closing the menu ends the program and raises FormClosed, which writes the end-of-app log.
     ''' </summary>
-    Private Sub Button5_Click(sender As Object, e As EventArgs) Handles btnClose.Click
+    Private Sub btnClose_Click(sender As Object, e As EventArgs) Handles btnClose.Click
         Close()
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles btnCamCut.Click
+    Private Sub btnCamCut_Click(sender As Object, e As EventArgs) Handles btnCamCut.Click
         Try
             Dim _Psi As ProcessStartInfo = New ProcessStartInfo
             _Psi.FileName = "Tools\DocumentScanForm.exe"
@@ -197,7 +197,7 @@ Public Class MenuForm
         End Try
     End Sub
 
-    Private Sub Button6_Click(sender As Object, e As EventArgs) Handles btnLicense.Click
+    Private Sub btnLicense_Click(sender As Object, e As EventArgs) Handles btnLicense.Click
         Using _licFrm = New LicenseForm
             _licFrm.lic = Lic
             _licFrm.ShowDialog(Me)

@@ -66,7 +66,7 @@ Public Class ZoomPictuerBox
     ''' <summary>
     ''' マウスが動く時に実行するイベント
     ''' </summary>
-    Private Sub NordaTroPictuerBoxEx_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
+    Private Sub ZoomPictuerBox_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
         Try
             ' ドラッグ中
             If currentImage Is Nothing Then Return
@@ -116,7 +116,7 @@ Public Class ZoomPictuerBox
     ''' <summary>
     ''' マウスが離されたときに実行するイベント
     ''' </summary>
-    Private Sub NordaTroPictuerBoxEx_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
+    Private Sub ZoomPictuerBox_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
         Try
             ' クリックから離された
             If e.Button = System.Windows.Forms.MouseButtons.Left Then
@@ -131,7 +131,7 @@ Public Class ZoomPictuerBox
     ''' <summary>
     ''' マウスが押されたときに実行するイベント
     ''' </summary>
-    Private Sub NordaTroPictuerBoxEx_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
+    Private Sub ZoomPictuerBox_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
         Try
             ' クリックした
             If e.Button = System.Windows.Forms.MouseButtons.Left AndAlso Not isDrag Then
@@ -147,7 +147,7 @@ Public Class ZoomPictuerBox
     End Sub
 
     ''' <summary>マウスホィール操作時に実行するイベントを設定します。</summary>
-    Private Sub NordaTroPictuerBoxEx_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub ZoomPictuerBox_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
         Try
             If currentImage Is Nothing Then Return
             ' 表示されていないのであれば無視する
@@ -213,7 +213,7 @@ Public Class ZoomPictuerBox
     ''' <summary>
     ''' 再描画時に実行するイベント
     ''' </summary>
-    Private Sub NordaTroPictuerBoxEx_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
+    Private Sub ZoomPictuerBox_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
         Try
             If currentImage IsNot Nothing Then
                 e.Graphics.DrawImage(currentImage, drawRectangle)
@@ -241,13 +241,13 @@ Public Class ZoomPictuerBox
     ''' 親コントロール変更時に実行するイベント
     ''' </summary>
     ''' <remarks>親コントロールが変更されたときに親フォームのマウスホィールイベントを上書きします。</remarks>
-    Private Sub NordaTroPictuerBoxEx_ParentChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.ParentChanged
+    Private Sub ZoomPictuerBox_ParentChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.ParentChanged
         Try
             If Parent IsNot Nothing Then
                 ' Unhooked from the old root and cleared so Setting hooks the wheel handler on the
                 ' root of the new parent chain.
                 If ownerForm IsNot Nothing Then
-                    RemoveHandler ownerForm.MouseWheel, AddressOf NordaTroPictuerBoxEx_MouseWheel
+                    RemoveHandler ownerForm.MouseWheel, AddressOf ZoomPictuerBox_MouseWheel
                 End If
                 ownerForm = Nothing
                 Setting()
@@ -256,13 +256,13 @@ Public Class ZoomPictuerBox
         End Try
     End Sub
 
-    Private Sub NordaTroZoomPictuerBox_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.SizeChanged
+    Private Sub ZoomPictuerBox_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.SizeChanged
         ' Resizing refits the image and resets zoom to 1, dropping any zoom and pan.
         Setting()
         Invalidate()
     End Sub
 
-    Private Sub NordaTroZoomPictuerBox_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+    Private Sub ZoomPictuerBox_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
         Try
             If currentImage IsNot Nothing Then
                 currentImage.Dispose()
@@ -270,7 +270,7 @@ Public Class ZoomPictuerBox
             currentImage = Nothing
             If ownerForm IsNot Nothing Then
                 ' Unhooked so the root control no longer calls into this disposed control.
-                RemoveHandler ownerForm.MouseWheel, AddressOf NordaTroPictuerBoxEx_MouseWheel
+                RemoveHandler ownerForm.MouseWheel, AddressOf ZoomPictuerBox_MouseWheel
             End If
             ownerForm = Nothing
         Catch ex As Exception
@@ -295,7 +295,7 @@ Public Class ZoomPictuerBox
                     End If
                 End While
 
-                AddHandler ownerForm.MouseWheel, AddressOf NordaTroPictuerBoxEx_MouseWheel
+                AddHandler ownerForm.MouseWheel, AddressOf ZoomPictuerBox_MouseWheel
             End If
             ' 幅が大きいのか高さが大きいほうではなく割合が大きい方を優先する
             If Width / currentImage.Width < Height / currentImage.Height Then
