@@ -25,7 +25,7 @@ Public Class ScanForm
     Dim Dec_IV() As Byte = {&H0, &H0, &H0, &H0, &H0, &H0, &H0, &H0, &H0, &H0, &H0, &H0, &H0, &H0,
 &H0, &H0}
 
-    Private Shared instncObj1 As OutsideDllClass.OutsideDellInstanceData
+    Private Shared scanModule As OutsideDllClass.OutsideDellInstanceData
 
     <DllImport("GCI32.dll", EntryPoint:="CameraInfo")>
     Private Shared Function CameraInfo32() As Integer
@@ -52,7 +52,7 @@ Public Class ScanForm
             Try
                 '******************************************
                 'それぞれの環境で作成したフォルダ/クラス名に変更してください
-                instncObj1 = OutsideDllClass.GetOutsideDllInstance("DocumentScanForm.DS.vvv", Dec_Key, Dec_IV, "DocumentScan", "DocumentScanClass")
+                scanModule = OutsideDllClass.GetOutsideDllInstance("DocumentScanForm.DS.vvv", Dec_Key, Dec_IV, "DocumentScan", "DocumentScanClass")
             Catch ex As Exception
                 End
             End Try
@@ -233,8 +233,8 @@ Public Class ScanForm
         End Try
     End Sub
     Private Sub AllObjectDispose(Optional isClose As Boolean = False)
-        If backgroundWorker2.IsBusy Then
-            backgroundWorker2.CancelAsync()
+        If previewWorker.IsBusy Then
+            previewWorker.CancelAsync()
         End If
         ' Waits until the worker has seen the cancellation and left its grab and decode, before
         ' _capture and _frame, which DoWork uses, are disposed.
@@ -272,8 +272,8 @@ Public Class ScanForm
         Threading.Thread.Sleep(100)
         If isClose Then
             ' The worker is disposed only on close; otherwise CameraOn runs it again.
-            backgroundWorker2.Dispose()
-            backgroundWorker2 = Nothing
+            previewWorker.Dispose()
+            previewWorker = Nothing
             workerStopped.Dispose()
         End If
 
@@ -285,14 +285,14 @@ Public Class ScanForm
 
     Private _bmp As Bitmap
     Private _graphic As Graphics
-    Private WithEvents backgroundWorker2 As New System.ComponentModel.BackgroundWorker With {.WorkerReportsProgress = True, .WorkerSupportsCancellation = True}
-    ''' <summary>Set while backgroundWorker2 is not using _capture and _frame.</summary>
+    Private WithEvents previewWorker As New System.ComponentModel.BackgroundWorker With {.WorkerReportsProgress = True, .WorkerSupportsCancellation = True}
+    ''' <summary>Set while previewWorker is not using _capture and _frame.</summary>
     Private workerStopped As New Threading.ManualResetEvent(True)
     ''' <summary>
-    ''' xH and yH are the letterbox offsets, xx and yy the drawn size, and imageRatio the
-    ''' image-to-screen scale set by setsize.
+    ''' xH and yH are the letterbox offsets, drawWidth and drawHeight the drawn size, and
+    ''' imageRatio the image-to-screen scale set by setsize.
     ''' </summary>
-    Private xH As Integer, yH As Integer, xx As Integer, yy As Integer, imageRatio As Double
+    Private xH As Integer, yH As Integer, drawWidth As Integer, drawHeight As Integer, imageRatio As Double
     Private _frame2 As Mat
 
     Private boxs As New List(Of Rectangle)
@@ -347,16 +347,16 @@ Public Class ScanForm
 
         setsize()
         workerStopped.Reset()
-        backgroundWorker2.RunWorkerAsync()
+        previewWorker.RunWorkerAsync()
     End Sub
-    Private Sub backgroundWorker2_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles backgroundWorker2.DoWork
+    Private Sub previewWorker_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles previewWorker.DoWork
         Try
-            Do Until backgroundWorker2.CancellationPending
+            Do Until previewWorker.CancellationPending
                 _capture.Grab()
                 ' Decodes into the existing _frame buffer that _bmp wraps, so the preview bitmap
                 ' changes in place.
                 NativeMethods.videoio_VideoCapture_operatorRightShift_Mat(_capture.CvPtr, _frame.CvPtr)
-                backgroundWorker2.ReportProgress(0)
+                previewWorker.ReportProgress(0)
 
                 ' The 100 ms pause limits the preview to about ten frames a second.
                 Threading.Thread.Sleep(100)
@@ -366,7 +366,7 @@ Public Class ScanForm
         End Try
     End Sub
 
-    Private Sub backgroundWorker2_ProgressChanged(ByVal sender As Object, ByVal e As System.ComponentModel.ProgressChangedEventArgs) Handles backgroundWorker2.ProgressChanged
+    Private Sub previewWorker_ProgressChanged(ByVal sender As Object, ByVal e As System.ComponentModel.ProgressChangedEventArgs) Handles previewWorker.ProgressChanged
         Try
 
             If _bmp IsNot Nothing AndAlso _graphic IsNot Nothing Then
@@ -374,7 +374,7 @@ Public Class ScanForm
                 ' Paint, so the preview is not kept across repaints. Mono's libgdiplus draws
                 ' nothing for a 24bpp bitmap on outside memory such as _bmp, so a copy is drawn.
                 Using frameImage = BitmapConverter.ToBitmap(_frame)
-                    _graphic.DrawImage(frameImage, xH, yH, xx, yy)
+                    _graphic.DrawImage(frameImage, xH, yH, drawWidth, drawHeight)
                 End Using
             End If
 
@@ -415,10 +415,10 @@ Public Class ScanForm
         Dim xd As Double = CDbl(Me.picOriginImage.Size.Width) / CDbl(_frame.Cols)
         Dim yd As Double = CDbl(Me.picOriginImage.Size.Height) / CDbl(_frame.Rows)
         imageRatio = Math.Min(xd, yd)
-        xx = CInt(_frame.Cols * imageRatio)
-        yy = CInt(_frame.Rows * imageRatio)
-        xH = CInt((Me.picOriginImage.Size.Width - xx) / 2)
-        yH = CInt((Me.picOriginImage.Size.Height - yy) / 2)
+        drawWidth = CInt(_frame.Cols * imageRatio)
+        drawHeight = CInt(_frame.Rows * imageRatio)
+        xH = CInt((Me.picOriginImage.Size.Width - drawWidth) / 2)
+        yH = CInt((Me.picOriginImage.Size.Height - drawHeight) / 2)
     End Sub
 
     Private Sub btnSnapShot_Click(sender As Object, e As EventArgs) Handles btnSnapShot.Click
@@ -427,7 +427,7 @@ Public Class ScanForm
     End Sub
 
     Private Sub SnapShot()
-        backgroundWorker2.CancelAsync()
+        previewWorker.CancelAsync()
         ' The worker must be done with _capture and _frame before they are read here.
         workerStopped.WaitOne()
         ' Only the live preview takes a new frame; a shown still keeps the frame its areas
@@ -502,14 +502,14 @@ Public Class ScanForm
         Try
             ClearImageCutInfo()
             ' The module receives the capture size, not the screen size.
-            OutsideDllClass.SetProperty(instncObj1, "currentImageSize", _bmp.Size)
-            If Not CBool(OutsideDllClass.DoMethod(instncObj1, "GetImageArea", matOrgin)) Then
+            OutsideDllClass.SetProperty(scanModule, "currentImageSize", _bmp.Size)
+            If Not CBool(OutsideDllClass.DoMethod(scanModule, "GetImageArea", matOrgin)) Then
                 ToolStripStatusLabel1.Text = "証票を認識できませんでした。"
                 Me.Update()
                 Me.Activate()
             Else
-                area = OutsideDllClass.GetProperty(instncObj1, "area")
-                cutArea = OutsideDllClass.GetProperty(instncObj1, "cutArea")
+                area = OutsideDllClass.GetProperty(scanModule, "area")
+                cutArea = OutsideDllClass.GetProperty(scanModule, "cutArea")
                 ToolStripStatusLabel1.Text = String.Format("{0}枚の証票を認識しました。", cutArea.Count)
 
 
@@ -589,7 +589,7 @@ Public Class ScanForm
     End Sub
 
     Private Sub ImageCut(no As Integer, isWrite As Boolean)
-        OutsideDllClass.DoMethod(instncObj1, "ImageCut", _frame, no, isWrite, OutputPath)
+        OutsideDllClass.DoMethod(scanModule, "ImageCut", _frame, no, isWrite, OutputPath)
 
 
     End Sub
