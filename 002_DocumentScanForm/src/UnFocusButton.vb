@@ -25,7 +25,7 @@ Public Class UnFocusButton
     ''' <summary>
     ''' Text starts at (4,4), inside the white patch drawn from (2,2).
     ''' </summary>
-    Private funcSf As New Point(4, 4)
+    Private funcPoint As New Point(4, 4)
 
     Public Sub New()
         MyBase.New()
@@ -42,12 +42,9 @@ Public Class UnFocusButton
         ' In Visual Basic, Nothing compares equal to String.Empty, so a null key also draws no
         ' label.
         If FunctionKey <> String.Empty Then
-            'MeasureString(String,Font)
             Dim rcSize As SizeF = e.Graphics.MeasureString(FunctionKey, funcFont)
-            'FillRectangle(Brush, Rectangle)
             e.Graphics.FillRectangle(funcBrushback, New Rectangle(2, 2, CInt(rcSize.Width + 2), CInt(rcSize.Height + 2)))
-            'DrawString(String, Font, Brush, PointF)
-            e.Graphics.DrawString(FunctionKey, funcFont, funcBrush, funcSf)
+            e.Graphics.DrawString(FunctionKey, funcFont, funcBrush, funcPoint)
         End If
 
     End Sub

@@ -18,7 +18,7 @@ Public Class FocusButton
     Private funcFont As New Font("ＭＳ ゴシック", 9, FontStyle.Bold)
     Private funcBrushback As New SolidBrush(Color.White)
     Private funcBrush As New SolidBrush(Color.Black)
-    Private funcSf As New Point(4, 4)
+    Private funcPoint As New Point(4, 4)
 #End Region
 
 #Region " プロパティ "
@@ -46,7 +46,7 @@ Public Class FocusButton
         ' The white box starts at (2,2) and is 2 px larger than the measured text, so text drawn
         ' at (4,4) sits inside it; a 20x12 label fills 22x14.
         e.Graphics.FillRectangle(funcBrushback, New Rectangle(2, 2, CInt(sz.Width + 2), CInt(sz.Height + 2)))
-        e.Graphics.DrawString(FunctionKey, funcFont, funcBrush, funcSf)
+        e.Graphics.DrawString(FunctionKey, funcFont, funcBrush, funcPoint)
     End Sub
 
 

@@ -9,7 +9,7 @@ Public Class UnFocusButton
     Private funcFont As New Font("ＭＳ ゴシック", 9, FontStyle.Bold)
     Private funcBrushback As New SolidBrush(Color.White)
     Private funcBrush As New SolidBrush(Color.Black)
-    Private funcSf As New Point(4, 4)
+    Private funcPoint As New Point(4, 4)
 
     Public Property FunctionKey() As String
         Get
@@ -42,7 +42,7 @@ Public Class UnFocusButton
         ' Same layout as the focusable button: the box is 2 px larger than the text and starts 2
         ' px before it.
         e.Graphics.FillRectangle(funcBrushback, New Rectangle(2, 2, CInt(sz.Width + 2), CInt(sz.Height + 2)))
-        e.Graphics.DrawString(FunctionKey, funcFont, funcBrush, funcSf)
+        e.Graphics.DrawString(FunctionKey, funcFont, funcBrush, funcPoint)
     End Sub
 
 
