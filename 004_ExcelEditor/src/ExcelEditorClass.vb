@@ -12,7 +12,7 @@ Public Class ExcelEditorClass
 
 	Private _workFolderPath As String = String.Empty
 	Private _xlsxFilePath As String = String.Empty
-	Private _ExcelFileStrem As IO.FileStream = Nothing
+	Private _ExcelFileStream As IO.FileStream = Nothing
 	Private _RegistSheet As New Dictionary(Of String, String)
 	Private _RegistStringValue As New List(Of String)
 	Private _LastRow As Integer = 2
@@ -20,14 +20,14 @@ Public Class ExcelEditorClass
 	Private _DocWorkbook As Xml.XmlDocument
 	Private _DocWorkbookRes As Xml.XmlDocument
 	Private _DocSharedStrings As Xml.XmlDocument
-	Private _DocResouce As Xml.XmlDocument
+	Private _DocResource As Xml.XmlDocument
 	Private _DocSheet As Xml.XmlDocument
 	Private _LastDataCell As Xml.XmlAttribute
 	Private disposedValue As Boolean
 	Private _BeforeSheetName As String = ""
 	Private _NowSheetIndex As String = ""
 	Private _IsSheetAdd As Boolean = False
-	Private Const _ConResouceDefault As String = "<?xml version=""1.0"" encoding=""UTF-8"" standalone=""yes""?><Relationships xmlns=""http://schemas.openxmlformats.org/package/2006/relationships""></Relationships>"
+	Private Const _ConResourceDefault As String = "<?xml version=""1.0"" encoding=""UTF-8"" standalone=""yes""?><Relationships xmlns=""http://schemas.openxmlformats.org/package/2006/relationships""></Relationships>"
 	Private ReadOnly _ConAfterHyperlinks As String() = {"printOptions", "pageMargins", "pageSetup", "headerFooter", "rowBreaks", "colBreaks",
 		"customProperties", "cellWatches", "ignoredErrors", "smartTags", "drawing", "legacyDrawing", "legacyDrawingHF", "picture",
 		"oleObjects", "controls", "webPublishItems", "tableParts", "extLst"}
@@ -59,7 +59,7 @@ Public Class ExcelEditorClass
 	Public Sub LastAbend()
 		' Keeps a read handle on the source file until Close or Dispose. Other processes can read it but
 		' not write it in the meantime.
-		_ExcelFileStrem = IO.File.Open(_xlsxFilePath, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read)
+		_ExcelFileStream = IO.File.Open(_xlsxFilePath, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read)
 		InitData()
 	End Sub
 
@@ -80,26 +80,26 @@ Public Class ExcelEditorClass
 			' The column letters follow the list index, so index 2 gives C and index 26 gives AA.
 			' Empty entries are skipped but still use up their letter.
 			Dim cellName As String = If(i >= 26, Chr(&H40 + i \ 26), "") + Chr(&H41 + i Mod 26) + _LastRow.ToString
-			Dim cell1 As Xml.XmlElement = _DocSheet.CreateElement("c", rowElement.NamespaceURI)
-			SetAttribute(_DocSheet, cell1, "r", cellName)
-			rowElement.AppendChild(cell1)
+			Dim cell As Xml.XmlElement = _DocSheet.CreateElement("c", rowElement.NamespaceURI)
+			SetAttribute(_DocSheet, cell, "r", cellName)
+			rowElement.AppendChild(cell)
 
 			Select Case columnValue.DataType
 				Case DataType.String
-					SetAttribute(_DocSheet, cell1, "t", "s")
-					rowElement.AppendChild(cell1)
+					SetAttribute(_DocSheet, cell, "t", "s")
+					rowElement.AppendChild(cell)
 				Case DataType.Date
-					SetAttribute(_DocSheet, cell1, "s", _StyleDate)
-					rowElement.AppendChild(cell1)
+					SetAttribute(_DocSheet, cell, "s", _StyleDate)
+					rowElement.AppendChild(cell)
 
 				Case DataType.Link
-					SetAttribute(_DocSheet, cell1, "s", _StyleHyperLink)
-					SetAttribute(_DocSheet, cell1, "t", "s")
-					rowElement.AppendChild(cell1)
+					SetAttribute(_DocSheet, cell, "s", _StyleHyperLink)
+					SetAttribute(_DocSheet, cell, "t", "s")
+					rowElement.AppendChild(cell)
 
 				Case DataType.Numeric
 					If columnValue.IsCamma Then
-						SetAttribute(_DocSheet, cell1, "s", _StyleAmount)
+						SetAttribute(_DocSheet, cell, "s", _StyleAmount)
 					End If
 
 			End Select
@@ -117,11 +117,11 @@ Public Class ExcelEditorClass
 					Else
 						valueIndex = _RegistStringValue.Count
 						Dim sstElement = _DocSharedStrings.GetElementsByTagName("sst")(0)
-						Dim siElement1 = _DocSharedStrings.CreateElement("si", sstElement.NamespaceURI)
-						Dim tElement2 = _DocSharedStrings.CreateElement("t", sstElement.NamespaceURI)
-						tElement2.AppendChild(_DocSharedStrings.CreateTextNode(columnValue.Value))
-						siElement1.AppendChild(tElement2)
-						sstElement.AppendChild(siElement1)
+						Dim siElement = _DocSharedStrings.CreateElement("si", sstElement.NamespaceURI)
+						Dim tElement = _DocSharedStrings.CreateElement("t", sstElement.NamespaceURI)
+						tElement.AppendChild(_DocSharedStrings.CreateTextNode(columnValue.Value))
+						siElement.AppendChild(tElement)
+						sstElement.AppendChild(siElement)
 						'新規の文字列
 						_RegistStringValue.Add(columnValue.Value)
 					End If
@@ -144,14 +144,14 @@ Public Class ExcelEditorClass
 						SetAttribute(_DocSheet, tmpHyperLink, "r:id", idStr, tmp.GetNamespaceOfPrefix("r"))
 						tmp.AppendChild(tmpHyperLink)
 						'参照リンクの設定
-						tmp = _DocResouce.GetElementsByTagName("Relationships")(0)
-						Dim tmpRelationsip = _DocResouce.CreateElement("Relationship", tmp.NamespaceURI)
-						SetAttribute(_DocResouce, tmpRelationsip, "Id", idStr)
-						SetAttribute(_DocResouce, tmpRelationsip, "Type",
+						tmp = _DocResource.GetElementsByTagName("Relationships")(0)
+						Dim tmpRelationship = _DocResource.CreateElement("Relationship", tmp.NamespaceURI)
+						SetAttribute(_DocResource, tmpRelationship, "Id", idStr)
+						SetAttribute(_DocResource, tmpRelationship, "Type",
 							 "http://schemas.openxmlformats.org/officeDocument/2006/relationships/hyperlink")
-						SetAttribute(_DocResouce, tmpRelationsip, "Target", "file://" + columnValue.ValueHyperLink)
-						SetAttribute(_DocResouce, tmpRelationsip, "TargetMode", "External")
-						tmp.AppendChild(tmpRelationsip)
+						SetAttribute(_DocResource, tmpRelationship, "Target", "file://" + columnValue.ValueHyperLink)
+						SetAttribute(_DocResource, tmpRelationship, "TargetMode", "External")
+						tmp.AppendChild(tmpRelationship)
 					End If
 
 				Case DataType.Date
@@ -161,7 +161,7 @@ Public Class ExcelEditorClass
 				Case DataType.Numeric
 					valueElement.AppendChild(_DocSheet.CreateTextNode(columnValue.Value))
 			End Select
-			cell1.AppendChild(valueElement)
+			cell.AppendChild(valueElement)
 			lastCellName = cellName
 		Next
 
@@ -186,14 +186,14 @@ Public Class ExcelEditorClass
 		' Sheet parts exist only after a sheet was targeted. Before that, only shared strings
 		' are written.
 		If Not _NowSheetIndex.Equals(String.Empty) Then
-			_DocResouce.Save(GetFullPath(String.Format("xl\worksheets\_rels\sheet{0}.xml.rels", _NowSheetIndex)))
+			_DocResource.Save(GetFullPath(String.Format("xl\worksheets\_rels\sheet{0}.xml.rels", _NowSheetIndex)))
 			_DocSheet.Save(GetFullPath(String.Format("xl\worksheets\sheet{0}.xml", _NowSheetIndex)))
 		End If
 	End Sub
 
 	Public Sub Close()
 		Save()
-		_ExcelFileStrem.Close()
+		_ExcelFileStream.Close()
 		' The previous file is kept with the extension "old", and any earlier backup is
 		' replaced. The handle must be closed before the move.
 		Dim oldfilePath = IO.Path.ChangeExtension(_xlsxFilePath, "old")
@@ -223,8 +223,7 @@ Public Class ExcelEditorClass
 		Next
 
 		_DocSharedStrings = GetXMLDocument("xl\sharedStrings.xml")
-		For Each str As Object In _DocSharedStrings.GetElementsByTagName("si")
-			Dim element = CType(str, Xml.XmlElement)
+		For Each element As Xml.XmlElement In _DocSharedStrings.GetElementsByTagName("si")
 			If element.ChildNodes(0).FirstChild Is Nothing Then
 				' 空文字
 				_RegistStringValue.Add(String.Empty)
@@ -278,9 +277,9 @@ Public Class ExcelEditorClass
 			SetAttribute(doc, xfDataNode, "xfId", "0")
 			SetAttribute(doc, xfDataNode, "applyNumberFormat", "1")
 			SetAttribute(doc, xfDataNode, "applyAlignment", "1")
-			Dim xfDataAllignmentNode = doc.CreateElement("alignment", cellXfs.NamespaceURI)
-			SetAttribute(doc, xfDataAllignmentNode, "horizontal", "left")
-			xfDataNode.AppendChild(xfDataAllignmentNode)
+			Dim xfDataAlignmentNode = doc.CreateElement("alignment", cellXfs.NamespaceURI)
+			SetAttribute(doc, xfDataAlignmentNode, "horizontal", "left")
+			xfDataNode.AppendChild(xfDataAlignmentNode)
 			cellXfs.AppendChild(xfDataNode)
 			doc.Save(GetFullPath("xl\styles.xml"))
 		End If
@@ -361,12 +360,12 @@ Public Class ExcelEditorClass
 				Next
 				resId += 1
 				Dim newRid As String = String.Format("rId{0}", resId)
-				Dim newRelationsip = _DocWorkbookRes.CreateElement("Relationship", relationshipsNode.NamespaceURI)
-				SetAttribute(_DocWorkbookRes, newRelationsip, "Id", newRid)
-				SetAttribute(_DocWorkbookRes, newRelationsip, "Type",
+				Dim newRelationship = _DocWorkbookRes.CreateElement("Relationship", relationshipsNode.NamespaceURI)
+				SetAttribute(_DocWorkbookRes, newRelationship, "Id", newRid)
+				SetAttribute(_DocWorkbookRes, newRelationship, "Type",
 							 "http://schemas.openxmlformats.org/officeDocument/2006/relationships/worksheet")
-				SetAttribute(_DocWorkbookRes, newRelationsip, "Target", String.Format("worksheets/sheet{0}.xml", _NowSheetIndex))
-				relationshipsNode.AppendChild(newRelationsip)
+				SetAttribute(_DocWorkbookRes, newRelationship, "Target", String.Format("worksheets/sheet{0}.xml", _NowSheetIndex))
+				relationshipsNode.AppendChild(newRelationship)
 				'コンテンツタイプにシート追加
 				Dim docContentTypes = GetXMLDocument("[Content_Types].xml")
 				Dim newOverride = docContentTypes.CreateElement("Override", docContentTypes.DocumentElement.NamespaceURI)
@@ -387,12 +386,12 @@ Public Class ExcelEditorClass
 		If Not IO.File.Exists(resFile) Then
 			' Creates an empty relationships part for sheets that have none, so hyperlinks can
 			' be added.
-			IO.File.WriteAllText(resFile, _ConResouceDefault)
+			IO.File.WriteAllText(resFile, _ConResourceDefault)
 		End If
-		_DocResouce = GetXMLDocument(String.Format("xl\worksheets\_rels\sheet{0}.xml.rels", _NowSheetIndex))
+		_DocResource = GetXMLDocument(String.Format("xl\worksheets\_rels\sheet{0}.xml.rels", _NowSheetIndex))
 		'最大番号のリンクRid取得
 		_HyperLinkMaxID = 0
-		For Each r As Xml.XmlNode In _DocResouce.GetElementsByTagName("Relationships")(0).ChildNodes
+		For Each r As Xml.XmlNode In _DocResource.GetElementsByTagName("Relationships")(0).ChildNodes
 			If r.Attributes("Id") IsNot Nothing AndAlso r.Attributes("Id").Value.StartsWith("rId") Then
 				_HyperLinkMaxID = Math.Max(_HyperLinkMaxID, CInt(Regex.Match(r.Attributes("Id").Value, "[\d]+").Value))
 			End If
@@ -437,8 +436,8 @@ Public Class ExcelEditorClass
 
 	Protected Overridable Sub Dispose(ByVal disposing As Boolean)
 		If Not Me.disposedValue Then
-			If disposing AndAlso _ExcelFileStrem IsNot Nothing Then
-				_ExcelFileStrem.Close()
+			If disposing AndAlso _ExcelFileStream IsNot Nothing Then
+				_ExcelFileStream.Close()
 			End If
 			Me.disposedValue = True
 		End If
