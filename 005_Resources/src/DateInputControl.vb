@@ -79,8 +79,7 @@ Public Class DateInputControl
                     Return
                 End If
                 '月末の桁数チェック
-                Dim m As Decimal = txtMonth.Value
-                Select Case m
+                Select Case txtMonth.Value
                     ' February has no day in the thirties.
                     Case 2
                         If txtDay.Value = 3 Then
@@ -108,7 +107,7 @@ Public Class DateInputControl
                     Return
                 End If
                 ' 31 is allowed only in months with 31 days.
-                If txtDay.Value = 1 AndAlso e.KeyChar = "3" AndAlso e.KeyChar = "3" Then
+                If txtDay.Value = 1 AndAlso e.KeyChar = "3" Then
                     Select Case txtMonth.Value
                         Case 1, 3, 5, 7, 8, 10, 12
                         Case Else
